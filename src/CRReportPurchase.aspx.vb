@@ -348,7 +348,7 @@ Public Class Inventory_Report_CRReportPurchase
             For i = 0 To docData.DocDetailList.Count - 1
                 If docData.DocDetailList(i).Amount > 0 Then
                     drItem = dtDocItem.NewRow()
-                    drItem("No") = i + 1
+                    drItem("No") = dtDocItem.Rows.Count + 1
                     drItem("MaterialCode") = docData.DocDetailList(i).MaterialCode.ToString
                     drItem("MaterialName") = docData.DocDetailList(i).MaterialName.ToString
                     drItem("Amount") = docData.DocDetailList(i).Amount
