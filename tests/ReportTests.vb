@@ -80,8 +80,9 @@ Public Class ReportTests
         Assert.Equal("", header.<ApproveBy>.Value)
         Dim lines = From line In report...<dtDocDetail> Select line.<No>.Value & " " & line.<MaterialCode>.Value & " " & line.<MaterialVATType>.Value & " " & CDec(line.<MaterialNetPrice>.Value).ToString("0.##")
         Assert.Equal({"1 M1  90", "2 M2 E 300", "3 M4 V 107"}, lines)
-        Dim totals = From total In report...<dtDocSum>.Elements() Select total.Value
-        Assert.Equal({"507", "10", "490", "28", "518", ""}, totals.Select(Function(value) If(value = "", "", CDec(value).ToString("0.##"))))
+        Dim totals = From total In report...<dtDocSum>.Elements() Take 5 Select CDec(total.Value)
+        Assert.Equal({507D, 10D, 490D, 28D, 518D}, totals)
+        Assert.Equal("", report...<GrandTotalText>.Value)
         Assert.Equal("Shop One Co|1 Road Soi 2  Pathum Bangkok 10330|TAX1", String.Join("|", report...<CompanyName>.Value, report...<CompanyAddress>.Value, report...<CompanyTaxId>.Value))
 
         report = PrintData(2)
