@@ -70,7 +70,7 @@ Public Class Inventory_Report_CRReportPurchase
         ElseIf Request.QueryString("LangID") = 2 Then
             crPath = Server.MapPath("..\Report\CRPurchase-TH.rpt")
         Else
-            crPath = Server.MapPath("..\Report\CRPurchase-TH.rpt")
+            crPath = Server.MapPath("..\Report\CRPurchase-EN.rpt")
         End If
     End Sub
 
@@ -100,14 +100,19 @@ Public Class Inventory_Report_CRReportPurchase
             If LoadNewDocument(CInt(Request.QueryString("DocumentShopID")), CInt(Request.QueryString("DocumentID")), 0, 0, resultText) = True Then
                 Dim myData As DataSet = GenarateDataset()
 
-                Dim rprt As New ReportDocument()
+                Using rprt As New ReportDocument()
 
-                CrReport.Visible = False
-                rprt.Load(crPath)
-                rprt.SetDataSource(myData)
-                rprt.ExportToHttpResponse(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, Response, False, "Document")
+                    CrReport.Visible = False
+                    rprt.Load(crPath)
+                    rprt.SetDataSource(myData)
+                    rprt.ExportToHttpResponse(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, Response, False, "Document")
+                End Using
+            Else
+                Response.Write(Server.HtmlEncode(resultText))
             End If
+        Catch ex As Threading.ThreadAbortException
         Catch ex As Exception
+            Response.Write(Server.HtmlEncode(ex.Message))
         End Try
     End Sub
 

@@ -16,6 +16,7 @@ End Namespace
 
 Namespace CrystalDecisions.CrystalReports.Engine
     Public Class ReportDocument
+        Inherits System.ComponentModel.Component
         Private reportFile As String
         Private reportData As DataSet
 

@@ -55,7 +55,7 @@ Public Class ReportTests
         Put("DocDetail", 4, 100, 1, 4, 1, 1, 107, 0, 2, 7)
     End Sub
 
-    Function Print(ByVal langID As Integer, ByVal documentID As Integer) As String
+    Function Print(ByVal langID As Integer, ByVal documentID As String) As String
         Dim client As New WebClient With {.Encoding = Text.Encoding.UTF8}
         Return client.DownloadString(PageUrl & "&LangID=" & langID & "&DocumentID=" & documentID)
     End Function
@@ -89,7 +89,8 @@ Public Class ReportTests
         Assert.Equal("CRPurchase-TH.rpt", report.@File)
         Assert.Equal("ใบสั่งซื้อ|Rush(Document Status : บันทึก)|เครดิต|ห้าร้อยสิบแปดบาทถ้วน", String.Join("|", report...<DocumentTypeName>.Value, report...<DocumentNote>.Value, report...<VendorTermOfPayment>.Value, report...<GrandTotalText>.Value))
 
-        Assert.DoesNotContain("<Report", Print(1, 999))
+        Assert.StartsWith("Document not found", Print(1, 999))
+        Assert.StartsWith("Conversion from string &quot;x&quot;", Print(1, "x"))
     End Sub
 
     <Fact>
